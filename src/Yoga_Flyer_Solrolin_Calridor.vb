@@ -69,7 +69,7 @@ Public Class Yoga_Flyer_Solrolin_Calridor
                 ' Cleared first so the push is not added to the current motion.
                 Player.Character.Velocity = Vector3.Zero
 
-                Player.Character.ApplyForce(Game.CurrentCamera.Direction * CType((force), Single))
+                Player.Character.ApplyForce(Game.CurrentCamera.Direction * CType(force, Single))
                 Player.Character.Heading = Game.CurrentCamera.Heading
                 ' Later E pushes use 3, and W flight then resumes from 3.
                 force = 3
